@@ -3,7 +3,8 @@ Imports System.Runtime.InteropServices
 Public Class Form1
     '------------------------------------------------------------------------------
     ' ftp関連の定数
-    Private Const url As String = "ftp://203.0.113.10/"
+    ' The server's address is the FtpUrl setting of the program's config file.
+    Private url As String = System.Configuration.ConfigurationManager.AppSettings("FtpUrl")
     ''' <summary>
     ''' Credentials sent with every FTP request made by this form.
     ''' </summary>
@@ -342,8 +343,8 @@ Public Class Form1
 
         lstTest.Items.Add("  インストールされている Version ")
 
-        ' An empty machine name makes OpenRemoteBaseKey open the local registry.
-        Using rk As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, "").OpenSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\")
+        ' Registry.LocalMachine is the local registry.
+        Using rk As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\")
 
             Dim versionKeyName As String
             Dim fw As Microsoft.Win32.RegistryKey
@@ -414,7 +415,7 @@ Public Class Form1
         End Using
 
         ' .NET Framework 4.5 は以下で調べられます。
-        Using installKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, "").OpenSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\v4\Full\")
+        Using installKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\NET Framework Setup\NDP\v4\Full\")
             ' The Release value under v4\Full is the only source used for 4.5 and later. If the
             ' key or the value is missing, the "not detected" line is printed.
             If Not installKey Is Nothing AndAlso Not installKey.GetValue("Release") Is Nothing Then
@@ -437,7 +438,7 @@ Public Class Form1
 
         lstTest.Items.Add("  インストールされている Version ")
 
-        Using keyClsid As Microsoft.Win32.RegistryKey = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey(Microsoft.Win32.RegistryHive.LocalMachine, "").OpenSubKey("SOFTWARE\Classes\CLSID\")
+        Using keyClsid As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\Classes\CLSID\")
             Dim clsidKeyName As String
             Dim clsidKey As Microsoft.Win32.RegistryKey
             Dim subKeyName As String
@@ -976,25 +977,9 @@ Public Class Form1
 
             '-------------------------
 
-            Try
-
-                Using ftpRes2 As System.Net.FtpWebResponse = _
-                        CType(ftpReq.GetResponse(), _
-                        System.Net.FtpWebResponse)
-                End Using
-            Catch ex As Exception
-                'なにもしない
-            End Try
-
-
-            'FtpWebResponseを取得する
-            Using ftpRes As System.Net.FtpWebResponse = _
-                CType(ftpReq.GetResponse(), _
-                System.Net.FtpWebResponse)
-
+                ' The file is written to the request stream first; the response is taken after
+                ' the stream is closed.
                 Try
-                    lstTest.Items.Add(ftpRes.StatusCode)
-                    lstTest.Items.Add(ftpRes.StatusDescription)
                     Using reqStrm As System.IO.Stream = ftpReq.GetRequestStream()
                         'アップロードするファイルを開く
                         Using fs As New System.IO.FileStream(strPath & p_putFile, _
@@ -1010,14 +995,18 @@ Public Class Form1
                         End Using
                     End Using
 
-                    lstTest.Items.Add(ftpRes.StatusCode)
-                    lstTest.Items.Add(ftpRes.StatusDescription)
+                    'FtpWebResponseを取得する
+                    Using ftpRes As System.Net.FtpWebResponse = _
+                        CType(ftpReq.GetResponse(), _
+                        System.Net.FtpWebResponse)
+                        lstTest.Items.Add(ftpRes.StatusCode)
+                        lstTest.Items.Add(ftpRes.StatusDescription)
+                    End Using
                 Catch ex As System.Net.WebException
                     ok = False
                     lstTest.Items.Add("   通信エラー発生(WebException)" & Str)
                     lstTest.Items.Add(ex.Message)
                 End Try
-            End Using
         Catch ex As Exception
             ok = False
             lstTest.Items.Add("   通信エラー発生" & Str)
