@@ -26,6 +26,8 @@ Public Class Form1
     Public Const VER_PLATFORM_WIN32_WINDOWS As Byte = 1
     Public Const VER_PLATFORM_WIN32_NT As Byte = 2
 
+    Public Const VER_NT_WORKSTATION As Byte = 1
+
     Public Const VER_SUITE_PERSONAL As Short = &H200S
 
     Public Const VER_SUITE_DATACENTER As Short = &H80
@@ -131,7 +133,7 @@ Public Class Form1
 
                         Select Case osvInfo.dwMinorVersion
                             Case 3
-                                winver = "Windows 10"
+                                winver = "Windows 8.1"
                             Case 2
                                 winver = "Windows 8"
                             Case 1
@@ -169,9 +171,11 @@ Public Class Form1
 
                                 winver = "Windows 2000"
 
-                                ' Datacenter is tested before Enterprise, so a mask with both bits
-                                ' reports Datacenter.
-                                If (osvInfo.wSuiteMask And VER_SUITE_DATACENTER) = VER_SUITE_DATACENTER Then
+                                ' A workstation is Professional. On a server, Datacenter is tested
+                                ' before Enterprise, so a mask with both bits reports Datacenter.
+                                If osvInfo.wProductType = VER_NT_WORKSTATION Then
+                                    winver += " Professional"
+                                ElseIf (osvInfo.wSuiteMask And VER_SUITE_DATACENTER) = VER_SUITE_DATACENTER Then
                                     winver += " Datacenter Server"
                                 ElseIf (osvInfo.wSuiteMask And VER_SUITE_ENTERPRISE) = VER_SUITE_ENTERPRISE Then
                                     winver += " Advanced Server"
@@ -405,11 +409,12 @@ Public Class Form1
                                     lstTest.Items.Add("          SubKeyName=" & subKeyName & "  " & version)
                                 End If
                             End If
-
+                            fw2.Close()
 
                         Next
                         lstTest.Items.Add("   ----------")
                     End If
+                    fw.Close()
                 End If
             Next
         End Using
@@ -459,7 +464,9 @@ Public Class Form1
                     For Each subKeyName In clsidKey.GetSubKeyNames()
 
                         Trace.WriteLine("subKeyName=" & subKeyName)
-                        Value = clsidKey.OpenSubKey(subKeyName).GetValue("", "").ToString
+                        Using subKey As Microsoft.Win32.RegistryKey = clsidKey.OpenSubKey(subKeyName)
+                            Value = subKey.GetValue("", "").ToString
+                        End Using
                         Trace.WriteLine("Value=" & Value)
                         lstTest.Items.Add("          SubKeyName=" & subKeyName & "  ﾃﾞｰﾀ=" & Value)
 
@@ -485,6 +492,7 @@ Public Class Form1
                     Next
                     lstTest.Items.Add("   ----------")
                 End If
+                clsidKey.Close()
             Next
         End Using
 
@@ -533,10 +541,15 @@ Public Class Form1
         lstTest.Items.Add("■DNS")
 
         Dim Count As Short = 1
-        ' Each local address is looked up in reverse. A failed lookup throws, and because
-        ' GetUserInfo runs first in GetEnvironmetInfo, that skips every later check.
+        ' Each local address is looked up in reverse. An address that has no name is shown as
+        ' it is, and the later checks go on.
         For Each HostAddress As System.Net.IPAddress In System.Net.Dns.GetHostEntry(System.Net.Dns.GetHostName()).AddressList
-            lstTest.Items.Add("IPアドレス" & Count.ToString & " DNS=" & System.Net.Dns.GetHostEntry(HostAddress).HostName)
+            Dim HostName As String = HostAddress.ToString
+            Try
+                HostName = System.Net.Dns.GetHostEntry(HostAddress).HostName
+            Catch ex As System.Net.Sockets.SocketException
+            End Try
+            lstTest.Items.Add("IPアドレス" & Count.ToString & " DNS=" & HostName)
             Count += 1
         Next
 
@@ -1045,7 +1058,8 @@ Public Class Form1
                     lstTest.Items.Add(s)
                     s = reader.ReadLine()
                 End While
-                lstTest.Items.Add(s)
+                ' An empty file has no line to add.
+                If s IsNot Nothing Then lstTest.Items.Add(s)
             End Using
         End If
     End Sub
