@@ -499,19 +499,19 @@ Public Class Form1
         ' Declared As Object, so GetYomi and Dispose are bound late, at run time. This compiles
         ' only with Option Strict Off.
         Dim imeClass As Object
-        Dim imeProgID As Object
+        Dim testText As String
 
         imeClass = New nmImeLanguage.ImeLanguage
-        imeProgID = "garritor株式会社"
-        lstTest.Items.Add(" かな変換のテスト｢" & imeProgID & "｣")
+        testText = "garritor株式会社"
+        lstTest.Items.Add(" かな変換のテスト｢" & testText & "｣")
 
-        For Each imeProgrm As String In progList
+        For Each progID As String In progList
             ' Skips the trailing Nothing slot of progList.
-            If Not imeProgrm Is Nothing Then
-                Dim wreult As String
+            If Not progID Is Nothing Then
+                Dim yomi As String
                 ' Prepending "" turns a Nothing result into an empty string.
-                wreult = "" & imeClass.GetYomi(imeProgID, imeProgrm)
-                lstTest.Items.Add(" ProgID=" & imeProgrm & "  変換結果=｢" & wreult & "｣")
+                yomi = "" & imeClass.GetYomi(testText, progID)
+                lstTest.Items.Add(" ProgID=" & progID & "  変換結果=｢" & yomi & "｣")
             End If
         Next
         imeClass.Dispose()
