@@ -231,7 +231,7 @@ Public Class Form1
 
     End Sub
 
-    Private Sub GetOsVersion2()
+    Private Sub RunWinver()
 
         lstTest.Items.Add(bline)
         lstTest.Items.Add("■OSバージョン情報確認")
@@ -637,7 +637,7 @@ Public Class Form1
         End Try
     End Sub
 
-    Private Sub GetEnvironmetInfo()
+    Private Sub GetEnvironmentInfo()
         Dim wFileName As String
         Dim item As String
 
@@ -738,7 +738,7 @@ Public Class Form1
                 ' Answering No leaves the list empty. The run can be started later from 再テスト.
                 If MsgBox("オカケンメイトの導入環境を確認する為の情報を収集します。" & vbCrLf & vbCrLf & " 処理を開始してもよろしいですか？", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxSetForeground, "確認入力") = MsgBoxResult.Yes Then
 
-                    GetEnvironmetInfo()
+                    GetEnvironmentInfo()
                 End If
             End If
 
@@ -814,7 +814,7 @@ Public Class Form1
     End Sub
 
     Private Sub mnuRetry_Click(sender As Object, e As EventArgs) Handles mnuRetry.Click
-        GetEnvironmetInfo()
+        GetEnvironmentInfo()
 
     End Sub
 
@@ -1071,7 +1071,7 @@ Public Class Form1
 
 
     Private Sub mnGetOsVersion_Click(sender As Object, e As EventArgs) Handles mnGetOsVersion.Click
-        GetOsVersion2()
+        RunWinver()
 
     End Sub
 
