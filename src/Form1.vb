@@ -278,7 +278,7 @@ Public Class Form1
         '--------------------
         Dim found As Boolean = False
         ' Stays True only if no location matched in any pass, which prints NOT FOUND.
-        Dim nf As Boolean = True
+        Dim notFound As Boolean = True
         '--------------------
         For i As Integer = 7 To 0 Step -1
             found = False
@@ -322,7 +322,7 @@ Public Class Form1
                 End If
             End If
             If found Then
-                nf = False
+                notFound = False
                 lstTest.Items.Add("   " & sDir & sFile)
                 fvi = System.Diagnostics.FileVersionInfo.GetVersionInfo(sDir & sFile)
                 lstTest.Items.Add("   " & fvi.ProductName)
@@ -332,7 +332,7 @@ Public Class Form1
             End If
         Next
         '--------------------
-        If nf Then
+        If notFound Then
             lstTest.Items.Add("   NOT FOUND ")
         End If
 
@@ -850,11 +850,11 @@ Public Class Form1
                                 ) As Boolean
 
         Dim ok As Boolean = True
-        Dim Str As String = ""
+        Dim mode As String = ""
         If p_Passive Then
-            Str = " PASSIVE MODE "
+            mode = " PASSIVE MODE "
         Else
-            Str = " ACTIVE MODE "
+            mode = " ACTIVE MODE "
         End If
 
         Try
@@ -914,20 +914,20 @@ Public Class Form1
                     End Using
                 Catch ex As System.Net.WebException
                     ok = False
-                    lstTest.Items.Add("   通信エラー発生(WebException)" & Str)
+                    lstTest.Items.Add("   通信エラー発生(WebException)" & mode)
                     lstTest.Items.Add(ex.Message)
                 End Try
 
             End Using
         Catch ex As Exception
             ok = False
-            lstTest.Items.Add("   通信エラー発生" & Str)
+            lstTest.Items.Add("   通信エラー発生" & mode)
             lstTest.Items.Add(ex.Message)
         Finally
             ' Either Catch clears ok. Only on success is the transferred file echoed between the
             ' banners.
             If ok Then
-                lstTest.Items.Add(p_Msg & "正常終了 " & Str)
+                lstTest.Items.Add(p_Msg & "正常終了 " & mode)
                 Dim s As String
                 ' Pads the banner so it lines up with the 60-character bline. For "GetTest.txt"
                 ' the closing text " △ Download File (GetTest.txt) Eof " is 35 characters, giving
@@ -955,11 +955,11 @@ Public Class Form1
                                 ) As Boolean
 
         Dim ok As Boolean = True
-        Dim Str As String = ""
+        Dim mode As String = ""
         If p_Passive Then
-            Str = " PASSIVE MODE "
+            mode = " PASSIVE MODE "
         Else
-            Str = " ACTIVE MODE "
+            mode = " ACTIVE MODE "
         End If
 
 
@@ -1017,16 +1017,16 @@ Public Class Form1
                     End Using
                 Catch ex As System.Net.WebException
                     ok = False
-                    lstTest.Items.Add("   通信エラー発生(WebException)" & Str)
+                    lstTest.Items.Add("   通信エラー発生(WebException)" & mode)
                     lstTest.Items.Add(ex.Message)
                 End Try
         Catch ex As Exception
             ok = False
-            lstTest.Items.Add("   通信エラー発生" & Str)
+            lstTest.Items.Add("   通信エラー発生" & mode)
             lstTest.Items.Add(ex.Message)
         Finally
             If ok Then
-                lstTest.Items.Add(p_Msg & "正常終了 " & Str)
+                lstTest.Items.Add(p_Msg & "正常終了 " & mode)
                 Dim s As String
                 ' Same padding for uploads. " ▽ Upload File (PutTest.txt) Eof " is 33 characters,
                 ' which gives 26 dashes; for TestReport.txt it gives 23. A name longer than 37
