@@ -692,7 +692,7 @@ Public Class Form1
             Application.DoEvents()
 
             Using sw As New System.IO.StreamWriter(wFileName, True, System.Text.Encoding.GetEncoding("shift_jis"))
-                ' Items are written through ToString, so StatusCode entries appear by enum name.
+                ' Each item is converted to String, so StatusCode entries appear as numbers.
                 For Each item In lstTest.Items
                     sw.WriteLine(item)
                 Next
