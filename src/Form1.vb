@@ -990,36 +990,36 @@ Public Class Form1
 
             '-------------------------
 
-                ' The file is written to the request stream first; the response is taken after
-                ' the stream is closed.
-                Try
-                    Using reqStrm As System.IO.Stream = ftpReq.GetRequestStream()
-                        'アップロードするファイルを開く
-                        Using fs As New System.IO.FileStream(strPath & p_putFile, _
-                               System.IO.FileMode.Open, System.IO.FileAccess.Read)
-                            'ストリームに書き込み
-                            Dim b(1024) As Byte
-                            ' Reading once before the loop means an empty file sends no data.
-                            Dim n As Integer = fs.Read(b, 0, b.Length)
-                            While n > 0
-                                reqStrm.Write(b, 0, n)
-                                n = fs.Read(b, 0, b.Length)
-                            End While
-                        End Using
+            ' The file is written to the request stream first; the response is taken after
+            ' the stream is closed.
+            Try
+                Using reqStrm As System.IO.Stream = ftpReq.GetRequestStream()
+                    'アップロードするファイルを開く
+                    Using fs As New System.IO.FileStream(strPath & p_putFile, _
+                           System.IO.FileMode.Open, System.IO.FileAccess.Read)
+                        'ストリームに書き込み
+                        Dim b(1024) As Byte
+                        ' Reading once before the loop means an empty file sends no data.
+                        Dim n As Integer = fs.Read(b, 0, b.Length)
+                        While n > 0
+                            reqStrm.Write(b, 0, n)
+                            n = fs.Read(b, 0, b.Length)
+                        End While
                     End Using
+                End Using
 
-                    'FtpWebResponseを取得する
-                    Using ftpRes As System.Net.FtpWebResponse = _
-                        CType(ftpReq.GetResponse(), _
-                        System.Net.FtpWebResponse)
-                        lstTest.Items.Add(ftpRes.StatusCode)
-                        lstTest.Items.Add(ftpRes.StatusDescription)
-                    End Using
-                Catch ex As System.Net.WebException
-                    ok = False
-                    lstTest.Items.Add("   通信エラー発生(WebException)" & mode)
-                    lstTest.Items.Add(ex.Message)
-                End Try
+                'FtpWebResponseを取得する
+                Using ftpRes As System.Net.FtpWebResponse = _
+                    CType(ftpReq.GetResponse(), _
+                    System.Net.FtpWebResponse)
+                    lstTest.Items.Add(ftpRes.StatusCode)
+                    lstTest.Items.Add(ftpRes.StatusDescription)
+                End Using
+            Catch ex As System.Net.WebException
+                ok = False
+                lstTest.Items.Add("   通信エラー発生(WebException)" & mode)
+                lstTest.Items.Add(ex.Message)
+            End Try
         Catch ex As Exception
             ok = False
             lstTest.Items.Add("   通信エラー発生" & mode)
